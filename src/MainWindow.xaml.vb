@@ -25,8 +25,8 @@ Partial Public Class MainWindow
     ''' These are dependency properties so that the ProgressBar inside the BusyContentTemplate
     ''' can bind to them through RelativeSource AncestorType=Window.
     ''' </summary>
-    Public Shared ReadOnly BusyProgressValueProperty As DependencyProperty = DependencyProperty.Register("BusyProgressValue", GetType(Double), GetType(MainWindow), New PropertyMetadata(0D))
-    Public Shared ReadOnly BusyProgressMaximumProperty As DependencyProperty = DependencyProperty.Register("BusyProgressMaximum", GetType(Double), GetType(MainWindow), New PropertyMetadata(0D))
+    Public Shared ReadOnly BusyProgressValueProperty As DependencyProperty = DependencyProperty.Register("BusyProgressValue", GetType(Double), GetType(MainWindow), New PropertyMetadata(0R))
+    Public Shared ReadOnly BusyProgressMaximumProperty As DependencyProperty = DependencyProperty.Register("BusyProgressMaximum", GetType(Double), GetType(MainWindow), New PropertyMetadata(0R))
 
     Public Property BusyProgressValue() As Double
         Get

@@ -48,7 +48,7 @@ Partial Public Class ProductInformationWindow
     '** Function open calling application in HYPERLINK control
     Private Sub Hyperlink_RequestNavigate(ByVal sender As System.Object, ByVal e As System.Windows.Navigation.RequestNavigateEventArgs)
         ' Process.Start hands the address to the shell, which opens it in the default browser.
-        System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(e.Uri.AbsoluteUri))
+        System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(e.Uri.AbsoluteUri) With {.UseShellExecute = True})
         ' Marking the event handled stops it from routing further.
         e.Handled = True
     End Sub
