@@ -26,6 +26,10 @@ Public Class InfoViewModel
 #Region "IDataErrorInfo"
     Public ReadOnly Property [Error] As String Implements IDataErrorInfo.Error
         Get
+            If ValidateEmailFrom() Is Nothing AndAlso ValidateServer() Is Nothing AndAlso ValidatePort() Is Nothing AndAlso ValidateEmailTo() Is Nothing AndAlso ValidateTimeout() Is Nothing Then
+                Return Nothing
+            End If
+
             Return "Errors in the validation of the informations inserted"
         End Get
     End Property

@@ -8,11 +8,12 @@ Partial Public Class MainWindow
 
     Private mInfoVM As InfoViewModel
     ''' <summary>
-    ''' One field is shared by the load, manual send and automatic check workers. Starting a new
-    ''' worker replaces the reference, which is why the completion handlers compare it with the
-    ''' sender.
+    ''' One field is shared by the load and manual send workers, and mBackgroundWorkerAuto holds the
+    ''' automatic check's. Starting a new worker replaces the reference, which is why the completion
+    ''' handlers compare it with the sender.
     ''' </summary>
     Private mBackgroundWorker As BackgroundWorker
+    Private mBackgroundWorkerAuto As BackgroundWorker
     ''' <summary>
     ''' True stops the automatic check from restarting itself. Only a confirmed start resets it
     ''' to False.
@@ -171,16 +172,16 @@ Partial Public Class MainWindow
             BusyProgressValue = 0
             BusyIndicator_InvioAuto.BusyContent = "Seconds to check: "
             BusyIndicator_InvioAuto.IsBusy = True
-            mBackgroundWorker = New BackgroundWorker()
-            mBackgroundWorker.WorkerSupportsCancellation = True
-            AddHandler mBackgroundWorker.DoWork, AddressOf DoWorkAuto
-            AddHandler mBackgroundWorker.RunWorkerCompleted, AddressOf OnWorkCompletedAuto
+            mBackgroundWorkerAuto = New BackgroundWorker()
+            mBackgroundWorkerAuto.WorkerSupportsCancellation = True
+            AddHandler mBackgroundWorkerAuto.DoWork, AddressOf DoWorkAuto
+            AddHandler mBackgroundWorkerAuto.RunWorkerCompleted, AddressOf OnWorkCompletedAuto
             ' An empty timeout field falls back to 60 iterations, one per second.
-            mBackgroundWorker.RunWorkerAsync(New Tuple(Of Dispatcher, Dispatcher, Integer, Boolean)(Dispatcher, Me.BusyIndicator_InvioAuto.Dispatcher, Convert.ToInt32(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text.ToString()), 60, Me.TextBox_Timeout.Text)), verificaSeInviare))
+            mBackgroundWorkerAuto.RunWorkerAsync(New Tuple(Of Dispatcher, Dispatcher, Integer, Boolean)(Dispatcher, Me.BusyIndicator_InvioAuto.Dispatcher, Convert.ToInt32(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text.ToString()), 60, Me.TextBox_Timeout.Text)), verificaSeInviare))
         Else
             'Il controllo è attivo: lo fermo
-            If mBackgroundWorker IsNot Nothing AndAlso mBackgroundWorker.IsBusy Then
-                mBackgroundWorker.CancelAsync()
+            If mBackgroundWorkerAuto IsNot Nothing AndAlso mBackgroundWorkerAuto.IsBusy Then
+                mBackgroundWorkerAuto.CancelAsync()
             End If
 
             BusyIndicator_InvioAuto.IsBusy = False
@@ -260,10 +261,10 @@ Partial Public Class MainWindow
     Private Sub OnWorkCompletedAuto(sender As Object, e As RunWorkerCompletedEventArgs)
         Dim w As BackgroundWorker = DirectCast(sender, BackgroundWorker)
 
-        ' If mBackgroundWorker is still w I know that this is the one that just completed
-        If Object.ReferenceEquals(mBackgroundWorker, w) Then
-            mBackgroundWorker.Dispose()
-            mBackgroundWorker = Nothing
+        ' If mBackgroundWorkerAuto is still w I know that this is the one that just completed
+        If Object.ReferenceEquals(mBackgroundWorkerAuto, w) Then
+            mBackgroundWorkerAuto.Dispose()
+            mBackgroundWorkerAuto = Nothing
             BusyIndicator_InvioAuto.IsBusy = False
             System.Threading.Thread.Sleep(1000)
 
@@ -287,11 +288,14 @@ Partial Public Class MainWindow
         Config.SetValueAppSetting("SavePswd", Me.CheckBox_SavePassword.IsChecked.ToString())
 
         ' The password is stored only when it is non-empty and Remember password is checked.
-        ' Otherwise any MailPswd already saved is left as it is.
+        ' With Remember password unchecked any MailPswd already saved is cleared; with it checked
+        ' and the field empty, the saved one is left as it is.
         If If(String.IsNullOrEmpty(pswdEmailFrom), False, Me.CheckBox_SavePassword.IsChecked) Then
             Config.SetValueAppSetting("MailPswd", crypt.Encode(pswdEmailFrom))
             ' This relies on mInfoVM having been created by the initial load.
             mInfoVM.Password = pswdEmailFrom
+        ElseIf Not Me.CheckBox_SavePassword.IsChecked Then
+            Config.SetValueAppSetting("MailPswd", String.Empty)
         End If
 
         Config.SetValueAppSetting("MailFrom", Me.TextBox_EmailFrom.Text.ToString())
@@ -392,9 +396,9 @@ Partial Public Class MainWindow
         If Xceed.Wpf.Toolkit.MessageBox.Show("Start the procedure to verify the change of the informations every " & Me.TextBox_Timeout.Text.ToString() & " seconds?" & vbNewLine & vbNewLine & "NOTE: The email after the one already sent will be sent only if the information will change", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
             'Verifica periodicamente ogni time se le informazioni sono cambiate per inviarle via mail
             mStopMailAuto = False
-            ' This is read from the same field as the cycle length, so the bar fills exactly
-            ' once per cycle.
-            BusyProgressMaximum = CDbl(Me.TextBox_Timeout.Text)
+            ' This is read from the same field as the cycle length, with the same fallback to 60
+            ' for an empty field, so the bar fills exactly once per cycle.
+            BusyProgressMaximum = CDbl(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text.ToString()), 60, Me.TextBox_Timeout.Text))
             SovrascriviConfig()
             System.Threading.Thread.Sleep(1000)
             ' The first cycle passes False, so one email is always sent when the automatic
@@ -405,11 +409,11 @@ Partial Public Class MainWindow
 
     Private Sub Button_MailAutoStop_Click(sender As Object, e As RoutedEventArgs) Handles Button_MailAutoStop.Click
         If Xceed.Wpf.Toolkit.MessageBox.Show("Ending the automatic control, will not be sent any email at the change of the WAN IP. Continue?", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
-            If mBackgroundWorker IsNot Nothing AndAlso mBackgroundWorker.IsBusy Then
+            If mBackgroundWorkerAuto IsNot Nothing AndAlso mBackgroundWorkerAuto.IsBusy Then
                 ' The flag is set before CancelAsync so the completion handler does not
                 ' restart the cycle. If no worker is running, nothing changes.
                 mStopMailAuto = True
-                mBackgroundWorker.CancelAsync()
+                mBackgroundWorkerAuto.CancelAsync()
             End If
         End If
     End Sub
