@@ -240,7 +240,7 @@ Public Class InfoViewModel
             Else
                 Dim expression As String = "^(\s*,?\s*[0-9a-zA-Z]([-.\w]*[0-9a-zA-Z])*@([0-9a-zA-Z][-\w]*[0-9a-zA-Z]\.)+[a-zA-Z]{2,9})+\s*$"
                 Dim reg As New Regex(expression)
-                If Not reg.IsMatch(EmailFrom.ToString) Then
+                If Not reg.IsMatch(EmailFrom) Then
                     Return "email in SMTP is wrong"
                 End If
             End If
@@ -275,7 +275,7 @@ Public Class InfoViewModel
             Else
                 Dim expression As String = "^(\s*,?\s*[0-9a-zA-Z]([-.\w]*[0-9a-zA-Z])*@([0-9a-zA-Z][-\w]*[0-9a-zA-Z]\.)+[a-zA-Z]{2,9})+\s*$"
                 Dim reg As New Regex(expression)
-                If Not reg.IsMatch(EmailTo.ToString) Then
+                If Not reg.IsMatch(EmailTo) Then
                     Return "email in Send to is wrong"
                 End If
             End If

@@ -48,7 +48,7 @@ Partial Public Class MainWindow
     End Property
 
     Private Function GetVersion() As String
-        Return System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString() & " - v. " & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major.ToString() & "." & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor.ToString() & "." & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Build.ToString()
+        Return System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & " - v. " & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major.ToString() & "." & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor.ToString() & "." & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Build.ToString()
     End Function
 
     '-----------------------
@@ -79,9 +79,9 @@ Partial Public Class MainWindow
                     "- <font size=2 face=verdana>" & Me.Label_LANIP.Content.ToString() & " " & Me.Label_LANIPValue.Content.ToString() & "</font><br /><br />" &
                     "- <font size=2 face=verdana>" & Me.Label_GatewayIP.Content.ToString() & " " & Me.Label_GatewayIPValue.Content.ToString() & "</font><br /><br />"
 
-        If email.Invia(Config.GetValueAppSetting("MailSubject"), body, Me.TextBox_EmailFrom.Text.ToString(), New Dictionary(Of String, String)() From {
-                {"To", Me.TextBox_EmailTo.Text.ToString()}
-            }, Me.TextBox_Server.Text.ToString(), CBool(Me.CheckBox_SMTPAuthentication.IsChecked), Me.TextBox_Port.Text.ToString(), Me.TextBox_PasswordEmailFrom.Password.ToString(), Not sendInfoAutomatic, verificaSeInviare) Then
+        If email.Invia(Config.GetValueAppSetting("MailSubject"), body, Me.TextBox_EmailFrom.Text, New Dictionary(Of String, String)() From {
+                {"To", Me.TextBox_EmailTo.Text}
+            }, Me.TextBox_Server.Text, CBool(Me.CheckBox_SMTPAuthentication.IsChecked), Me.TextBox_Port.Text, Me.TextBox_PasswordEmailFrom.Password, Not sendInfoAutomatic, verificaSeInviare) Then
             Return True
         Else
             Return False
@@ -177,7 +177,7 @@ Partial Public Class MainWindow
             AddHandler mBackgroundWorkerAuto.DoWork, AddressOf DoWorkAuto
             AddHandler mBackgroundWorkerAuto.RunWorkerCompleted, AddressOf OnWorkCompletedAuto
             ' An empty timeout field falls back to 60 iterations, one per second.
-            mBackgroundWorkerAuto.RunWorkerAsync(New Tuple(Of Dispatcher, Dispatcher, Integer, Boolean)(Dispatcher, Me.BusyIndicator_InvioAuto.Dispatcher, Convert.ToInt32(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text.ToString()), 60, Me.TextBox_Timeout.Text)), verificaSeInviare))
+            mBackgroundWorkerAuto.RunWorkerAsync(New Tuple(Of Dispatcher, Dispatcher, Integer, Boolean)(Dispatcher, Me.BusyIndicator_InvioAuto.Dispatcher, Convert.ToInt32(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text), 60, Me.TextBox_Timeout.Text)), verificaSeInviare))
         Else
             'Il controllo è attivo: lo fermo
             If mBackgroundWorkerAuto IsNot Nothing AndAlso mBackgroundWorkerAuto.IsBusy Then
@@ -194,7 +194,7 @@ Partial Public Class MainWindow
         Me.Dispatcher.BeginInvoke(DispatcherPriority.Send, New System.Threading.SendOrPostCallback(
             Sub()
                 If SendInfo() Then
-                    Xceed.Wpf.Toolkit.MessageBox.Show("Email sent successfully", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.OK, MessageBoxImage.Information)
+                    Xceed.Wpf.Toolkit.MessageBox.Show("Email sent successfully", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, MessageBoxButton.OK, MessageBoxImage.Information)
                     mCredentialAlreadyVerify = True
                 End If
             End Sub), Nothing)
@@ -281,10 +281,10 @@ Partial Public Class MainWindow
         Dim pswdEmailFrom As String = String.Empty
 
         'Sovrascrivo le info da Config
-        pswdEmailFrom = TextBox_PasswordEmailFrom.Password.ToString()
-        Config.SetValueAppSetting("SMTP", Me.TextBox_Server.Text.ToString())
+        pswdEmailFrom = TextBox_PasswordEmailFrom.Password
+        Config.SetValueAppSetting("SMTP", Me.TextBox_Server.Text)
         Config.SetValueAppSetting("SSL", Me.CheckBox_SMTPAuthentication.IsChecked.ToString())
-        Config.SetValueAppSetting("PortSMTP", Me.TextBox_Port.Text.ToString())
+        Config.SetValueAppSetting("PortSMTP", Me.TextBox_Port.Text)
         Config.SetValueAppSetting("SavePswd", Me.CheckBox_SavePassword.IsChecked.ToString())
 
         ' The password is stored only when it is non-empty and Remember password is checked.
@@ -298,9 +298,9 @@ Partial Public Class MainWindow
             Config.SetValueAppSetting("MailPswd", String.Empty)
         End If
 
-        Config.SetValueAppSetting("MailFrom", Me.TextBox_EmailFrom.Text.ToString())
-        Config.SetValueAppSetting("MailTo", Me.TextBox_EmailTo.Text.ToString())
-        Config.SetValueAppSetting("timeout", Me.TextBox_Timeout.Text.ToString())
+        Config.SetValueAppSetting("MailFrom", Me.TextBox_EmailFrom.Text)
+        Config.SetValueAppSetting("MailTo", Me.TextBox_EmailTo.Text)
+        Config.SetValueAppSetting("timeout", Me.TextBox_Timeout.Text)
     End Sub
 
     Private Sub SetNotifyIconInSystemTrayApplication()
@@ -311,7 +311,7 @@ Partial Public Class MainWindow
         mNotifyIcon.Icon = New System.Drawing.Icon(VariabiliGlobali.FileIco)
 
         ' Set other properties.
-        mNotifyIcon.Text = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString()
+        mNotifyIcon.Text = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
         mNotifyIcon.BalloonTipText = Me.Title
         ' The icon stays visible from start-up until the window first changes to a
         ' non-minimized state.
@@ -361,7 +361,7 @@ Partial Public Class MainWindow
 
     Private Sub Button_MailOnDemandStart_Click(sender As Object, e As RoutedEventArgs) Handles Button_MailOnDemandStart.Click
         If (Me.CheckBox_SMTPAuthentication.IsChecked AndAlso String.IsNullOrEmpty(Me.TextBox_PasswordEmailFrom.Password)) Then
-            Xceed.Wpf.Toolkit.MessageBox.Show("Password required", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.OK, MessageBoxImage.Warning)
+            Xceed.Wpf.Toolkit.MessageBox.Show("Password required", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, MessageBoxButton.OK, MessageBoxImage.Warning)
             TextBox_PasswordEmailFrom.Focus()
             Return
         End If
@@ -388,17 +388,17 @@ Partial Public Class MainWindow
 
     Private Sub Button_MailAuto_Click(sender As Object, e As RoutedEventArgs) Handles Button_MailAuto.Click
         If (Me.CheckBox_SMTPAuthentication.IsChecked AndAlso String.IsNullOrEmpty(Me.TextBox_PasswordEmailFrom.Password)) Then
-            Xceed.Wpf.Toolkit.MessageBox.Show("Password required", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.OK, MessageBoxImage.Warning)
+            Xceed.Wpf.Toolkit.MessageBox.Show("Password required", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, MessageBoxButton.OK, MessageBoxImage.Warning)
             TextBox_PasswordEmailFrom.Focus()
             Return
         End If
 
-        If Xceed.Wpf.Toolkit.MessageBox.Show("Start the procedure to verify the change of the informations every " & Me.TextBox_Timeout.Text.ToString() & " seconds?" & vbNewLine & vbNewLine & "NOTE: The email after the one already sent will be sent only if the information will change", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+        If Xceed.Wpf.Toolkit.MessageBox.Show("Start the procedure to verify the change of the informations every " & Me.TextBox_Timeout.Text & " seconds?" & vbNewLine & vbNewLine & "NOTE: The email after the one already sent will be sent only if the information will change", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
             'Verifica periodicamente ogni time se le informazioni sono cambiate per inviarle via mail
             mStopMailAuto = False
             ' This is read from the same field as the cycle length, with the same fallback to 60
             ' for an empty field, so the bar fills exactly once per cycle.
-            BusyProgressMaximum = CDbl(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text.ToString()), 60, Me.TextBox_Timeout.Text))
+            BusyProgressMaximum = CDbl(IIf(String.IsNullOrEmpty(Me.TextBox_Timeout.Text), 60, Me.TextBox_Timeout.Text))
             SovrascriviConfig()
             System.Threading.Thread.Sleep(1000)
             ' The first cycle passes False, so one email is always sent when the automatic
@@ -408,7 +408,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub Button_MailAutoStop_Click(sender As Object, e As RoutedEventArgs) Handles Button_MailAutoStop.Click
-        If Xceed.Wpf.Toolkit.MessageBox.Show("Ending the automatic control, will not be sent any email at the change of the WAN IP. Continue?", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+        If Xceed.Wpf.Toolkit.MessageBox.Show("Ending the automatic control, will not be sent any email at the change of the WAN IP. Continue?", System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
             If mBackgroundWorkerAuto IsNot Nothing AndAlso mBackgroundWorkerAuto.IsBusy Then
                 ' The flag is set before CancelAsync so the completion handler does not
                 ' restart the cycle. If no worker is running, nothing changes.

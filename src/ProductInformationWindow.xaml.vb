@@ -22,17 +22,17 @@ Partial Public Class ProductInformationWindow
 
         ' Add information on product windows
         Hyperlink_CompanyProductLink.NavigateUri = New Uri( _
-            (CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCompanyAttribute), False)(0), System.Reflection.AssemblyCompanyAttribute)).Company.ToString)
+            (CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCompanyAttribute), False)(0), System.Reflection.AssemblyCompanyAttribute)).Company)
         TextBlock_CompanyProductText.Text = "Develop by" & vbCrLf & _
-            (CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCompanyAttribute), False)(0), System.Reflection.AssemblyCompanyAttribute)).Company.ToString
+            (CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCompanyAttribute), False)(0), System.Reflection.AssemblyCompanyAttribute)).Company
         ' Each read takes element (0), so the entry assembly must carry every attribute used here,
         ' or indexing throws.
-        Label_TitleProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyTitleAttribute), False)(0), System.Reflection.AssemblyTitleAttribute).Title.ToString
-        Label_DescriptionProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyDescriptionAttribute), False)(0), System.Reflection.AssemblyDescriptionAttribute).Description.ToString
-        Label_Product2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyProductAttribute), False)(0), System.Reflection.AssemblyProductAttribute).Product.ToString
-        Hyperlink_CopyrightProductLink.NavigateUri = New Uri(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCopyrightAttribute), False)(0), System.Reflection.AssemblyCopyrightAttribute).Copyright.ToString)
-        TextBlock_CopyrightProductText.Text = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCopyrightAttribute), False)(0), System.Reflection.AssemblyCopyrightAttribute).Copyright.ToString
-        Label_VersionProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version.ToString.Substring(0, Len(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version.ToString) - 2)
+        Label_TitleProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyTitleAttribute), False)(0), System.Reflection.AssemblyTitleAttribute).Title
+        Label_DescriptionProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyDescriptionAttribute), False)(0), System.Reflection.AssemblyDescriptionAttribute).Description
+        Label_Product2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyProductAttribute), False)(0), System.Reflection.AssemblyProductAttribute).Product
+        Hyperlink_CopyrightProductLink.NavigateUri = New Uri(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCopyrightAttribute), False)(0), System.Reflection.AssemblyCopyrightAttribute).Copyright)
+        TextBlock_CopyrightProductText.Text = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCopyrightAttribute), False)(0), System.Reflection.AssemblyCopyrightAttribute).Copyright
+        Label_VersionProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version.Substring(0, Len(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version) - 2)
 
         ' This relies on the title label being filled above, so "InfoIP" gives "InfoIP's
         ' informations".
