@@ -225,7 +225,7 @@ Partial Public Class MainWindow
         Dim tuple = DirectCast(e.Argument, Tuple(Of Dispatcher, Dispatcher, Integer, Boolean))
         Dim mainDispatcher As Dispatcher = tuple.Item1
 
-        Dim smoothEndUpdaterDispatcher As Dispatcher = tuple.Item2
+        Dim busyIndicatorDispatcher As Dispatcher = tuple.Item2
         Dim iterations As Integer = tuple.Item3
         Dim verificaSeInviare As Boolean = tuple.Item4
 
@@ -253,7 +253,7 @@ Partial Public Class MainWindow
             ' Invoke waits until the UI thread has applied the value, because the dependency
             ' property and BusyContent can only be set on their owner thread.
             mainDispatcher.Invoke(New Action(Of Integer)(AddressOf UpdateProgressBarValue), i)
-            smoothEndUpdaterDispatcher.Invoke(New Action(Of Integer)(AddressOf UpdateCaption), iterations - i)
+            busyIndicatorDispatcher.Invoke(New Action(Of Integer)(AddressOf UpdateCaption), iterations - i)
             System.Threading.Thread.Sleep(1000)
         Next
     End Sub
