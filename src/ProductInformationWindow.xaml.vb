@@ -27,16 +27,16 @@ Partial Public Class ProductInformationWindow
             (CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCompanyAttribute), False)(0), System.Reflection.AssemblyCompanyAttribute)).Company
         ' Each read takes element (0), so the entry assembly must carry every attribute used here,
         ' or indexing throws.
-        Label_TitleProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyTitleAttribute), False)(0), System.Reflection.AssemblyTitleAttribute).Title
-        Label_DescriptionProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyDescriptionAttribute), False)(0), System.Reflection.AssemblyDescriptionAttribute).Description
-        Label_Product2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyProductAttribute), False)(0), System.Reflection.AssemblyProductAttribute).Product
+        Label_TitleProductValue.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyTitleAttribute), False)(0), System.Reflection.AssemblyTitleAttribute).Title
+        Label_DescriptionProductValue.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyDescriptionAttribute), False)(0), System.Reflection.AssemblyDescriptionAttribute).Description
+        Label_ProductValue.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyProductAttribute), False)(0), System.Reflection.AssemblyProductAttribute).Product
         Hyperlink_CopyrightProductLink.NavigateUri = New Uri(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCopyrightAttribute), False)(0), System.Reflection.AssemblyCopyrightAttribute).Copyright)
         TextBlock_CopyrightProductText.Text = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyCopyrightAttribute), False)(0), System.Reflection.AssemblyCopyrightAttribute).Copyright
-        Label_VersionProduct2.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version.Substring(0, Len(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version) - 2)
+        Label_VersionProductValue.Content = CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version.Substring(0, Len(CType(AssemblyEntry.GetCustomAttributes(GetType(System.Reflection.AssemblyFileVersionAttribute), False)(0), System.Reflection.AssemblyFileVersionAttribute).Version) - 2)
 
         ' This relies on the title label being filled above, so "InfoIP" gives "InfoIP's
         ' informations".
-        Me.Title = (Label_TitleProduct2.Content + "'s informations")
+        Me.Title = (Label_TitleProductValue.Content + "'s informations")
 
         'Init button BuyMeABeer
         Hyperlink_BuyMeABeer.NavigateUri = New Uri("https://www.paypal.com/cgi-bin/webscr?cmd=_s-xclick&hosted_button_id=YOUR_BUTTON_ID")
