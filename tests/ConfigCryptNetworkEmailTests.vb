@@ -10,7 +10,7 @@ Imports Xunit
 ''' never run in parallel with each other.
 ''' </summary>
 <Collection("config file")>
-Public Class ConfigJobTests
+Public Class ConfigFileTests
 
     <Fact>
     Public Sub SettingWrittenIsReadBackAndSavedInTheFile()
@@ -35,7 +35,7 @@ Public Class ConfigJobTests
 
 End Class
 
-Public Class JobTests
+Public Class CryptNetworkEmailTests
 
     <Fact>
     Public Sub PasswordRoundTripsThroughCrypt()
